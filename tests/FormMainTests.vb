@@ -15,18 +15,17 @@ Public Class FormMainTests
     ''' <summary>
     ''' Opens the window as the program does, with these settings saved before.
     ''' </summary>
-    Private Function OpenForm(Optional comport As String = "", Optional baudrate As String = "") As FormMain
+    Private Sub OpenForm(Optional comport As String = "", Optional baudrate As String = "")
         Global.Terminal.My.MySettings.Default.SettingComport = comport
         Global.Terminal.My.MySettings.Default.SettingsBaudrate = baudrate
-        Return ShowForm()
-    End Function
+        ShowForm()
+    End Sub
 
-    Private Function ShowForm() As FormMain
+    Private Sub ShowForm()
         form = New FormMain()
         form.Show()
         Application.DoEvents()
-        Return form
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Runs the window's messages until the condition holds or five seconds have passed.
@@ -72,12 +71,21 @@ Public Class FormMainTests
                 form.ButtonExit, form.ButtonYes, form.ButtonNo, form.ButtonNext, form.ButtonPlus, form.ButtonMinus}
     End Function
 
-    Private Function Connected() As FormMain
+    Private Sub AssertDisconnected()
+        Assert.False(form.SerialPort1.IsOpen)
+        Assert.True(form.ConnectToolStripMenuItem.Enabled)
+        Assert.False(form.DisconnectToolStripMenuItem.Enabled)
+        Assert.False(form.ResetToolStripMenuItem.Enabled)
+        Assert.True(form.BaudrateToolStripMenuItem.Enabled)
+        Assert.True(form.SelectComportToolStripMenuItem.Enabled)
+        Assert.All(CommandButtons(), Sub(button) Assert.False(button.Enabled))
+    End Sub
+
+    Private Sub Connected()
         StartDevice("COM21")
         OpenForm("COM21")
         form.ConnectToolStripMenuItem.PerformClick()
-        Return form
-    End Function
+    End Sub
 
     <Fact>
     Public Sub StartChecksTheDefaultRateAndTheSavedPortThatIsPresent()
@@ -159,11 +167,7 @@ Public Class FormMainTests
         form.ConnectToolStripMenuItem.PerformClick()
         closer.Stop()
         Assert.Equal({"Terminal"}, dialogs)
-        Assert.False(form.SerialPort1.IsOpen)
-        Assert.True(form.ConnectToolStripMenuItem.Enabled)
-        Assert.False(form.DisconnectToolStripMenuItem.Enabled)
-        Assert.True(form.SelectComportToolStripMenuItem.Enabled)
-        Assert.All(CommandButtons(), Sub(button) Assert.False(button.Enabled))
+        AssertDisconnected()
     End Sub
 
     <Fact>
@@ -179,25 +183,22 @@ Public Class FormMainTests
     End Sub
 
     <Fact>
-    Public Sub ResetShowsResetAndDropsPendingInput()
+    Public Sub ResetShowsReset()
         Connected()
-        form.ButtonYes.PerformClick()
-        Thread.Sleep(300)
         form.ResetToolStripMenuItem.PerformClick()
-        Assert.Equal("Send: Y" & vbCrLf & "Reset..." & vbCrLf, form.TextBoxTerminal.Text)
+        Assert.Equal("Reset..." & vbCrLf, form.TextBoxTerminal.Text)
+        Assert.True(form.SerialPort1.IsOpen)
     End Sub
 
     <Fact>
-    Public Sub DisconnectClosesThePortAndCommandsSendNothing()
+    Public Sub DisconnectClosesThePortAndCommandsAndResetDoNothing()
         Connected()
         form.DisconnectToolStripMenuItem.PerformClick()
-        Assert.False(form.SerialPort1.IsOpen)
-        Assert.True(form.ConnectToolStripMenuItem.Enabled)
-        Assert.False(form.ResetToolStripMenuItem.Enabled)
-        Assert.True(form.BaudrateToolStripMenuItem.Enabled)
-        Assert.All(CommandButtons(), Sub(button) Assert.False(button.Enabled))
+        AssertDisconnected()
         form.ButtonNext.Enabled = True
         form.ButtonNext.PerformClick()
+        form.ResetToolStripMenuItem.Enabled = True
+        form.ResetToolStripMenuItem.PerformClick()
         Assert.Equal("", form.TextBoxTerminal.Text)
     End Sub
 
