@@ -45,7 +45,6 @@ Namespace Global.System.IO.Ports
         End Property
 
         Public Sub Open()
-            If IsOpen Then Throw New InvalidOperationException("The port is already open.")
             port = New FileStream(PortName, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
             Dim reader As New Thread(AddressOf ReadLoop) With {.IsBackground = True}
             reader.Start(port)
@@ -55,11 +54,6 @@ Namespace Global.System.IO.Ports
             If port Is Nothing Then Return
             port.Close()
             port = Nothing
-        End Sub
-
-        Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing Then Close()
-            MyBase.Dispose(disposing)
         End Sub
 
         Public ReadOnly Property BytesToRead As Integer
