@@ -537,7 +537,7 @@ Public Class FormMain
                         ComportInfo.Text = "Comport: (" & ComportUserSelected & ") " & name2
                         arduino_find = True
                     Else
-                        If arduino_find = False Then
+                        If arduino_find = False AndAlso Not resulty.Exists(Function(caption) caption.Contains("(" & ComportUserSelected & ")")) Then
                             TermZeroComport_open = False
                             ConnectToolStripMenuItem.Enabled = False
                             DisconnectToolStripMenuItem.Enabled = False

@@ -135,6 +135,14 @@ Public Class FormMainTests
         Assert.True(WaitFor(Function() form.SelectComportToolStripMenuItem.DropDownItems.Count = 0))
         Assert.False(form.ConnectToolStripMenuItem.Enabled)
         Assert.Equal("Comport: ", form.ComportInfo.Text)
+        StartDevice("COM22")
+        Assert.True(WaitFor(Function() form.SelectComportToolStripMenuItem.DropDownItems.Count = 1))
+        form.SelectComportToolStripMenuItem.DropDownItems(0).PerformClick()
+        form.ConnectToolStripMenuItem.PerformClick()
+        StartDevice("COM21")
+        Assert.True(WaitFor(Function() form.SelectComportToolStripMenuItem.DropDownItems.Count = 2))
+        Assert.True(form.DisconnectToolStripMenuItem.Enabled)
+        Assert.All(CommandButtons(), Sub(button) Assert.True(button.Enabled))
     End Sub
 
     <Fact>
