@@ -21,7 +21,7 @@ Public Class FormMain
     ''' Written on the serial thread; each event replaces it with a new array.
     ''' </summary>
     Private buffer As Byte()
-    Private Delegate Sub SetTextCallback(ByVal [send_temp] As String)
+    Private Delegate Sub SetTextCallback(ByVal command As String)
     Private TempBuffer As String = Nothing
 
 #Region "Formmain_load/close"
@@ -425,7 +425,7 @@ Public Class FormMain
 
 #Region "Send to com"
 
-    Private Sub sendToCom(ByVal [send_temp] As String)
+    Private Sub sendToCom(ByVal command As String)
         Try
             ' The click handlers run on the UI thread, so normally the Else branch runs. Errors,
             ' such as writing to a closed port, are swallowed and the click does nothing.
@@ -438,15 +438,15 @@ Public Class FormMain
                 ButtonPlus.InvokeRequired And ButtonMinus.InvokeRequired Then
 
                 Dim d As New SetTextCallback(AddressOf sendToCom)
-                Me.Invoke(d, New Object() {[send_temp]})
+                Me.Invoke(d, New Object() {command})
             Else
                 ' Unsent bytes from an earlier command are dropped, so only this command goes out.
                 SerialPort1.DiscardOutBuffer()
                 ' Each command is one character followed by LF, then CR.
-                SerialPort1.Write([send_temp])
+                SerialPort1.Write(command)
                 SerialPort1.Write(vbLf)
                 SerialPort1.Write(vbCr)
-                TextBoxTerminal.AppendText("Send: " & [send_temp] & vbCrLf)
+                TextBoxTerminal.AppendText("Send: " & command & vbCrLf)
                 TextBoxTerminal.ScrollToCaret()
             End If
         Catch x As Exception
@@ -491,7 +491,7 @@ Public Class FormMain
         ' here.
         Try
             Dim arduino_find As Boolean = False
-            Dim resulty As List(Of String) = Nothing
+            Dim captions As List(Of String) = Nothing
             'check if device arduino in plug in windows
             SelectComportToolStripMenuItem.DropDownItems.Clear()
 
@@ -499,24 +499,24 @@ Public Class FormMain
             ' and check mark are attached by index. It advances only after a successful add.
             ComportListIndex = 0    'Reset from count 0 ( Comport )
             Using searcher = New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity WHERE Caption like '%(COM%'")
-                resulty = (From i In searcher.Get().Cast(Of ManagementBaseObject)().ToList() Select caption = i("Caption").ToString()).ToList()
+                captions = (From i In searcher.Get().Cast(Of ManagementBaseObject)().ToList() Select caption = i("Caption").ToString()).ToList()
             End Using
 
             'Sort the strings in the list (things like "COM10" appear before "COM3")
-            resulty.Sort()
+            captions.Sort()
             ' The sort compares whole captions, so entries are ordered by device name first, not
             ' by port number.
-            For Each printer_name In resulty
+            For Each device_caption In captions
                 Try
                     'Name comport
-                    Dim name1 As String = Trim(Mid(printer_name, InStr(printer_name, "(", CompareMethod.Text) + 1, InStr(printer_name, ")", CompareMethod.Text) - InStr(printer_name, "(", CompareMethod.Text) - 1))
+                    Dim name1 As String = Trim(Mid(device_caption, InStr(device_caption, "(", CompareMethod.Text) + 1, InStr(device_caption, ")", CompareMethod.Text) - InStr(device_caption, "(", CompareMethod.Text) - 1))
                     'Replace the "(" and ")" characters with empty strings "" (remove)
                     name1 = name1.Replace("(", "").Replace(")", "")
                     'Convert symbol to number
                     name1 = "COM" & ConvertSymbol(name1)
 
                     'Name arduino device
-                    Dim name2 As String = Trim(Mid(printer_name, InStr(printer_name, "-", CompareMethod.Text) + 1, InStr(printer_name, "(", CompareMethod.Text) - InStr(printer_name, "-", CompareMethod.Text) - 1))
+                    Dim name2 As String = Trim(Mid(device_caption, InStr(device_caption, "-", CompareMethod.Text) + 1, InStr(device_caption, "(", CompareMethod.Text) - InStr(device_caption, "-", CompareMethod.Text) - 1))
                     ' For the caption "USB Serial Device (COM3)", name1 is "COM3". There is no
                     ' "-", so name2 is all the text before "(". The item text becomes "(COM3) USB
                     ' Serial Device", and ComportSelected_Click parses that same format back.
@@ -537,7 +537,7 @@ Public Class FormMain
                         ComportInfo.Text = "Comport: (" & ComportUserSelected & ") " & name2
                         arduino_find = True
                     Else
-                        If arduino_find = False AndAlso Not resulty.Exists(Function(caption) caption.Contains("(" & ComportUserSelected & ")")) Then
+                        If arduino_find = False AndAlso Not captions.Exists(Function(caption) caption.Contains("(" & ComportUserSelected & ")")) Then
                             TermZeroComport_open = False
                             ConnectToolStripMenuItem.Enabled = False
                             DisconnectToolStripMenuItem.Enabled = False
@@ -566,7 +566,7 @@ Public Class FormMain
                 End Try
             Next
             'If there is no hexapod connected
-            If resulty.Count = 0 Then
+            If captions.Count = 0 Then
                 ' Reached when no caption contains "(COM".
                 TermZeroComport_open = False
                 ConnectToolStripMenuItem.Enabled = False
