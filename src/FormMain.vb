@@ -499,7 +499,7 @@ Public Class FormMain
             ' and check mark are attached by index. It advances only after a successful add.
             ComportListIndex = 0    'Reset from count 0 ( Comport )
             Using searcher = New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity WHERE Caption like '%(COM%'")
-                captions = (From i In searcher.Get().Cast(Of ManagementBaseObject)().ToList() Select caption = i("Caption").ToString()).ToList()
+                captions = (From i In searcher.Get().Cast(Of ManagementBaseObject)() Select caption = i("Caption").ToString()).ToList()
             End Using
 
             'Sort the strings in the list (things like "COM10" appear before "COM3")
@@ -637,7 +637,7 @@ Public Class FormMain
             For Each m As Match In Regex.Matches(str, "[0-9]*", RegexOptions.None)
                 sb.Append(m.Value)
             Next
-            If sb.ToString().Equals("") Then Return CStr(-1)
+            If sb.ToString().Equals("") Then Return "-1"
             Return sb.ToString()
         Catch ex As Exception
             Return ""
